@@ -65,7 +65,7 @@ Public Class FrameMenu
             menu = "<div id=" & """" & id_div & """" & ">"
             ' -------------- Call function BuildMenu ---------------------- '
             For j = 0 To dtMapDate.Rows.Count - 1
-                menu += (GenerateMenuInventory(dtMapDate.Rows(j)("PermissionGroupID"), dtMapDate.Rows(j)("PermissionGroupName"), permissionMenu, parentDTMenuHasPermIDParen, parentDTMenuLinkURLByPermIDParent, id_div, id_ul, class_li, langID, ParentButtonDialog, requestDocTypeList, roDocTypeList, transDocTypeList, prepareDocTypeList, isInv, strIPAddress, receiveSetting, staffId, staffRoleID))
+                menu += (GenerateMenuInventory(dtMapDate.Rows(j)("PermissionGroupID"), dtMapDate.Rows(j)("PermissionGroupName"), permissionMenu, parentDTMenuHasPermIDParen, parentDTMenuLinkURLByPermIDParent, id_div, id_ul, class_li, langID, ParentButtonDialog, requestDocTypeList, transDocTypeList, prepareDocTypeList, roDocTypeList, isInv, strIPAddress, receiveSetting, staffId, staffRoleID))
             Next
             '-------------------------------------------------- Call function BuildMenu -------------------------- '
             menu += "</div>"

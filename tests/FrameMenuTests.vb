@@ -25,6 +25,12 @@ Public Class FrameMenuTests
         Return frame.MenuInventory(db, cnn, -1, assignIDs, staffRoleID, 7, 1, receiveSetting, "inv", "", "", "")
     End Function
 
+    ' One item's popup dialog, which MenuInventory appends after its div.
+    Private Shared Function Dialog(ByVal html As String, ByVal itemID As Integer) As String
+        Dim start As Integer = html.IndexOf("<div id=""dialog_" & itemID & """")
+        Return html.Substring(start, html.IndexOf("<div style=""clear: both; width:100%;"">", start) - start)
+    End Function
+
     <Fact>
     Public Sub MenuInventory_ShowsEachGroupWithItsButtonsAndDialogs()
         Dim html As String = Menu(1)
@@ -32,6 +38,18 @@ Public Class FrameMenuTests
         Assert.Contains("onclick=""popupdialog('dialog_15047');""><img src=""images/icon/15047.png""", html)
         Assert.Contains("<div id=""dialog_15047"" title=""Transfer"" style=""display:none;"">", html)
         Assert.Contains("addTab('#t15052','Report','Inventory/Report.aspx?Type=2&ID=15052&Order=2&GroupID=20&LangID=en&InvId=1');", html)
+    End Sub
+
+    <Fact>
+    Public Sub MenuInventory_DialogsListTheirOwnDocumentTypesAndChildItems()
+        Dim html As String = Menu(1)
+        Assert.Contains("'Transfer B','Inventory/TransferDocument.aspx?LangID=en&DocTrnasferTypeID=201&InvId=1'", Dialog(html, 15047))
+        Assert.DoesNotContain("Receive C", Dialog(html, 15047))
+        Assert.Contains("'Receive C','Inventory/ReceiveFromTransfer.aspx?LangID=en&DocReceiveTypeId=301&InvId=1'", Dialog(html, 15079))
+        Assert.DoesNotContain("Prepare D", Dialog(html, 15079))
+        Assert.Contains("'รอบเตรียมRequest A','Inventory/PackingManagement.aspx?LangID=en&DocPackingTypeId=101&InvId=1'", Dialog(html, 15068))
+        Assert.Contains("addTab('#t15051','Stock Count','Inventory/StockCount.aspx?Mode=1&LangID=en&InvId=1');", Dialog(html, 15050))
+        Assert.Contains("'Receive C','Inventory/ReceiveCompareFromTransfer.aspx?LangID=en&DocReceiveTypeId=301&InvId=1'", Dialog(Menu(1, receiveSetting:=1), 15079))
     End Sub
 
     <Fact>
