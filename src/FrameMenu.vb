@@ -39,6 +39,7 @@ Public Class FrameMenu
             prepareDocTypeList = New List(Of DocumentTypeFromTransferGroup_Data)
             Dim errMsg As String = ""
             objInv.TransferGroup_ListAllTransferGroupDocument(requestDocTypeList, transDocTypeList, roDocTypeList, prepareDocTypeList, errMsg)
+            If errMsg <> "" Then Return errMsg
 
             ' Prepare checkdata  
             dtMapDate.Columns.Add("PermissionGroupID", Type.GetType("System.String"))
