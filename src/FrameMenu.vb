@@ -461,6 +461,7 @@ Public Class FrameMenu
                         findRows = dtParentURL.Select(selectStr)
 
                         For j = 0 To (findRows.Length) - 1
+                            url = ""
                             If Not IsDBNull(findRows(j).Item("PermissionItemUrl")) Then
                                 If (findRows(j).Item("PermissionItemUrl").IndexOf("?") <> -1) Then
                                     url = findRows(j).Item("PermissionItemUrl") + "&LangID=" & subMD & "&InvId=" & isInv
