@@ -513,19 +513,19 @@ Public Class FrameMenu
 
     Private Function GenerateMainMenuInventory(ByVal PermissionGroupID As Integer, ByVal PermissionGroupName As String, ByVal DtData As DataTable, ByVal classSpan As String, ByVal LangID As Integer) As String
         Dim HTML As String = ""
-        Dim SubMD, llnkPurchase, linkPurchase, linkReceiveFromTransfer As String
+        Dim SubMD, linkReceiveFromPO, linkReceiveFromOrder, linkReceiveFromTransfer As String
         SubMD = ""
-        llnkPurchase = ""
-        linkPurchase = ""
+        linkReceiveFromPO = ""
+        linkReceiveFromOrder = ""
         linkReceiveFromTransfer = ""
         If LangID = 1 Then
-            llnkPurchase = "Receive From PO"
-            linkPurchase = "Receive From Order"
+            linkReceiveFromPO = "Receive From PO"
+            linkReceiveFromOrder = "Receive From Order"
             linkReceiveFromTransfer = "Receive From Transfer"
             SubMD = "en"
         ElseIf LangID = 2 Then
-            llnkPurchase = "เอกสารรับจากสั่งซื้อ"
-            linkPurchase = "เอกสารการรับตรง"
+            linkReceiveFromPO = "เอกสารรับจากสั่งซื้อ"
+            linkReceiveFromOrder = "เอกสารการรับตรง"
             linkReceiveFromTransfer = "เอกสารรับจากการโอนสินค้า"
             SubMD = "th"
         End If
@@ -540,8 +540,8 @@ Public Class FrameMenu
             If dtItem.Rows(i).Item("PermissionItemID") = 15046 Then
                 HTML &= "<li><a href=" & """" & dtItem.Rows(i).Item("ExtraUrl") & "&LangID=" & SubMD & """" & "><span class=" & """" & classSpan & """" & "></span>" & dtItem.Rows(i).Item("PermissionItemName") & "</a>"
                 HTML &= "<ul>"
-                HTML &= "<li><span class=" & """" & classSpan & """" & "></span><a href=" & """" & "Inventory/ReceiptFormPO.aspx?LangID=" & SubMD & """" & ">" & linkPurchase & "</a></li>"
-                HTML &= "<li><span class=" & """" & classSpan & """" & "></span><a href=" & """" & "Inventory/ReceiptFormPO.aspx?LangID=" & SubMD & """" & ">" & llnkPurchase & "</a></li>"
+                HTML &= "<li><span class=" & """" & classSpan & """" & "></span><a href=" & """" & "Inventory/ReceiptFormPO.aspx?LangID=" & SubMD & """" & ">" & linkReceiveFromOrder & "</a></li>"
+                HTML &= "<li><span class=" & """" & classSpan & """" & "></span><a href=" & """" & "Inventory/ReceiptFormPO.aspx?LangID=" & SubMD & """" & ">" & linkReceiveFromPO & "</a></li>"
                 HTML &= "<li><span class=" & """" & classSpan & """" & "></span><a href=" & """" & "Inventory/ReceiptFormTransfer.aspx?LangID=" & SubMD & """" & ">" & linkReceiveFromTransfer & "</a></li>"
                 HTML &= "</ul></li>"
             Else
