@@ -25,8 +25,8 @@ Public Class FrameMenu
             Dim i, j As Integer
             Dim isInv As Integer = DefaultInventory(ObjDB, ObjCnn)
             strIPAddress = DefaultIPAddressHQ(ObjDB, ObjCnn)
-            Dim parentDTMenuHasPermIDParen As DataTable = ListPermissionItemIdParen(ObjDB, ObjCnn)
-            Dim parentDTMenuLinkURLByPermIDParent As DataTable = ListLinkURLPermissionItemIdParen(ObjDB, ObjCnn, staffRoleID, langID)
+            Dim parentDTMenuHasPermIDParent As DataTable = ListPermissionItemIdParent(ObjDB, ObjCnn)
+            Dim parentDTMenuLinkURLByPermIDParent As DataTable = ListLinkURLPermissionItemIdParent(ObjDB, ObjCnn, staffRoleID, langID)
             Dim permissionMenu As DataTable = ListMenu(permissionCategoryID, permissionItemAssignID, staffRoleID, langID, ObjCnn, ObjDB, isInv)
 
             docData = New DocumentTypeFromTransferGroup_Data
@@ -66,7 +66,7 @@ Public Class FrameMenu
             menu = "<div id=" & """" & id_div & """" & ">"
             ' -------------- Call function BuildMenu ---------------------- '
             For j = 0 To dtMapDate.Rows.Count - 1
-                menu += (GenerateMenuInventory(dtMapDate.Rows(j)("PermissionGroupID"), dtMapDate.Rows(j)("PermissionGroupName"), permissionMenu, parentDTMenuHasPermIDParen, parentDTMenuLinkURLByPermIDParent, id_div, id_ul, class_li, langID, ParentButtonDialog, requestDocTypeList, transDocTypeList, prepareDocTypeList, roDocTypeList, isInv, strIPAddress, receiveSetting, staffId, staffRoleID))
+                menu += (GenerateMenuInventory(dtMapDate.Rows(j)("PermissionGroupID"), dtMapDate.Rows(j)("PermissionGroupName"), permissionMenu, parentDTMenuHasPermIDParent, parentDTMenuLinkURLByPermIDParent, id_div, id_ul, class_li, langID, ParentButtonDialog, requestDocTypeList, transDocTypeList, prepareDocTypeList, roDocTypeList, isInv, strIPAddress, receiveSetting, staffId, staffRoleID))
             Next
             '-------------------------------------------------- Call function BuildMenu -------------------------- '
             menu += "</div>"
@@ -314,11 +314,11 @@ Public Class FrameMenu
         Return ObjDB.List(query, ObjCnn)
     End Function
 
-    Private Function ListPermissionItemIdParen(ByVal objDB As POSControl.CDBUtil, ByVal objCnn As MySql.Data.MySqlClient.MySqlConnection) As DataTable
+    Private Function ListPermissionItemIdParent(ByVal objDB As POSControl.CDBUtil, ByVal objCnn As MySql.Data.MySqlClient.MySqlConnection) As DataTable
         Dim query As String = "SELECT DISTINCT PermissionItemIDParent FROM PermissionItem WHERE Deleted =0 AND PermissionItemIDParent >0 AND PermissionItemAssign=3"
         Return objDB.List(query, objCnn)
     End Function
-    Private Function ListLinkURLPermissionItemIdParen(ByVal objDB As POSControl.CDBUtil, ByVal objCnn As MySql.Data.MySqlClient.MySqlConnection, ByVal staffRoleId As Integer, ByVal langId As Integer) As DataTable
+    Private Function ListLinkURLPermissionItemIdParent(ByVal objDB As POSControl.CDBUtil, ByVal objCnn As MySql.Data.MySqlClient.MySqlConnection, ByVal staffRoleId As Integer, ByVal langId As Integer) As DataTable
         Dim query As String = "SELECT * FROM PermissionItem a, PermissionItemName b ,StaffPermission c "
         query &= " WHERE(a.PermissionItemID = b.PermissionItemID)"
         query &= " AND a.Deleted =0 "
