@@ -345,19 +345,19 @@ Public Class FrameMenu
         Dim dtSize As Integer
         Dim findRows As DataRow()
         Dim i, j As Integer
-        Dim HTML, actionPage, url, subMD As String
+        Dim HTML, actionPage, url, langCode As String
         dtSize = 0
         HTML = "<div style=" & """" & "font-weight:bold; font-size:12px;" & """" & ">" & permissionGroupName & "</div>"
         HTML &= "<div style=" & """" & "clear: both; width:100%; height: 1px; border-bottom:#ccc 1px solid;" & """" & ">&nbsp;</div>"
         Dim menuList As New DataTable
         Dim imagePath As String = ""
-        subMD = ""
+        langCode = ""
         url = ""
         actionPage = ""
         If langID = 1 Then
-            subMD = "en"
+            langCode = "en"
         ElseIf langID = 2 Then
-            subMD = "th"
+            langCode = "th"
         End If
         Call PrepareDataItem(permissionGroupID, menuList, dtData)
 
@@ -386,7 +386,7 @@ Public Class FrameMenu
 
                         For i = 0 To transferDocumentTypeList.Count - 1
                             actionPage = "&DocTrnasferTypeID=" & transferDocumentTypeList(i).DocumentTypeID & "&InvId=" & isInv
-                            url = "Inventory/TransferDocument.aspx?LangID=" & subMD
+                            url = "Inventory/TransferDocument.aspx?LangID=" & langCode
                             parentButton &= "<div style=" & """" & "float:left; width:70px; margin:10px;" & """" & ">"
                             parentButton &= "<div>"
                             parentButton &= "<button style=" & """" & "width:70px; height:70px;" & """" & " type=" & """" & "button" & """" & " onclick=" & """" & "addTab('#t" & menuList.Rows(dtSize).Item("PermissionItemID") & "','" & transferDocumentTypeList(i).DocumentTypeName & "','" & url & actionPage & "');" & """" & ">"
@@ -403,9 +403,9 @@ Public Class FrameMenu
                         For j = 0 To roTransferDocumentTypeList.Count - 1
                             actionPage = "&DocReceiveTypeId=" & roTransferDocumentTypeList(j).DocumentTypeID & "&InvId=" & isInv
                             If ReceiveSetting = 1 Then
-                                url = "Inventory/ReceiveCompareFromTransfer.aspx?LangID=" & subMD
+                                url = "Inventory/ReceiveCompareFromTransfer.aspx?LangID=" & langCode
                             Else
-                                url = "Inventory/ReceiveFromTransfer.aspx?LangID=" & subMD
+                                url = "Inventory/ReceiveFromTransfer.aspx?LangID=" & langCode
                             End If
 
                             parentButton &= "<div style=" & """" & "float:left; width:70px; margin:10px;" & """" & ">"
@@ -424,9 +424,9 @@ Public Class FrameMenu
                         For i = 0 To requestDocumentTypeList.Count - 1
                             actionPage = "&DocRequestTypeID=" & requestDocumentTypeList(i).DocumentTypeID
                             If isInv = 1 Then
-                                url = "Inventory/RequestDocument.aspx?LangID=" & subMD & "&InvId=" & isInv
+                                url = "Inventory/RequestDocument.aspx?LangID=" & langCode & "&InvId=" & isInv
                             Else
-                                url = "http://" & strIPAddress & "/promiseinventory/Inventory/RequestDocument.aspx?LangID=" & subMD & "&LinkAction=1&staffId=" & staffId & "&staffRoleId=" & staffRoleId & "&InvId=" & isInv
+                                url = "http://" & strIPAddress & "/promiseinventory/Inventory/RequestDocument.aspx?LangID=" & langCode & "&LinkAction=1&staffId=" & staffId & "&staffRoleId=" & staffRoleId & "&InvId=" & isInv
                             End If
 
                             parentButton &= "<div style=" & """" & "float:left; width:70px; margin:10px;" & """" & ">"
@@ -444,7 +444,7 @@ Public Class FrameMenu
                     Case 15068
                         For i = 0 To requestDocumentTypeList.Count - 1
                             actionPage = "&DocPackingTypeId=" & requestDocumentTypeList(i).DocumentTypeID & "&InvId=" & isInv
-                            url = "Inventory/PackingManagement.aspx?LangID=" & subMD
+                            url = "Inventory/PackingManagement.aspx?LangID=" & langCode
                             parentButton &= "<div style=" & """" & "float:left; width:70px; margin:10px;" & """" & ">"
                             parentButton &= "<div>"
                             parentButton &= "<button style=" & """" & "width:70px; height:70px;" & """" & " type=" & """" & "button" & """" & " onclick=" & """" & "addTab('#t" & menuList.Rows(dtSize).Item("PermissionItemID") & "','รอบเตรียม" & requestDocumentTypeList(i).DocumentTypeName & "','" & url & actionPage & "');" & """" & ">"
@@ -464,9 +464,9 @@ Public Class FrameMenu
                             url = ""
                             If Not IsDBNull(findRows(j).Item("PermissionItemUrl")) Then
                                 If (findRows(j).Item("PermissionItemUrl").IndexOf("?") <> -1) Then
-                                    url = findRows(j).Item("PermissionItemUrl") + "&LangID=" & subMD & "&InvId=" & isInv
+                                    url = findRows(j).Item("PermissionItemUrl") + "&LangID=" & langCode & "&InvId=" & isInv
                                 Else
-                                    url = findRows(j).Item("PermissionItemUrl") + "?LangID=" & subMD & "&InvId=" & isInv
+                                    url = findRows(j).Item("PermissionItemUrl") + "?LangID=" & langCode & "&InvId=" & isInv
                                 End If
                             End If
                             parentButton &= "<div style=" & """" & "float:left; width:70px; margin:10px;" & """" & ">"
@@ -488,15 +488,15 @@ Public Class FrameMenu
                 HTML &= "<div>"
                 If menuList.Rows(dtSize).Item("PermissionItemID") = 15097 Then 'button new document of inventory
                     If isInv = 1 Then 'head office inventory opens the local page, otherwise the page on the head office server
-                        url = "Inventory/PODocumentFromSelectBatch.aspx?LangID=" & subMD & "&staffId=" & staffId & "&staffRoleId=" & staffRoleId & "&InvId=" & isInv
+                        url = "Inventory/PODocumentFromSelectBatch.aspx?LangID=" & langCode & "&staffId=" & staffId & "&staffRoleId=" & staffRoleId & "&InvId=" & isInv
                     Else
-                        url = "http://" & strIPAddress & "/promiseinventory/Inventory/PODocumentFromSelectBatch.aspx?LangID=" & subMD & "&LinkAction=1&staffId=" & staffId & "&staffRoleId=" & staffRoleId & "&InvId=" & isInv
+                        url = "http://" & strIPAddress & "/promiseinventory/Inventory/PODocumentFromSelectBatch.aspx?LangID=" & langCode & "&LinkAction=1&staffId=" & staffId & "&staffRoleId=" & staffRoleId & "&InvId=" & isInv
                     End If
                     HTML &= "<button style=" & """" & "width:70px; height:70px;" & """" & " type=" & """" & "button" & """" & " onclick=" & """" & "addTab('#t" & menuList.Rows(dtSize).Item("PermissionItemID") & "','" & menuList.Rows(dtSize).Item("PermissionItemName") & "','" & url & "');" & """" & ">"
                 ElseIf menuList.Rows(dtSize).Item("PermissionItemID") = 15098 Then
                     HTML &= "<button style=" & """" & "width:70px; height:70px;" & """" & " type=" & """" & "button" & """" & " onclick=" & """" & "Logout();" & """" & ">"
                 Else
-                    HTML &= "<button style=" & """" & "width:70px; height:70px;" & """" & " type=" & """" & "button" & """" & " onclick=" & """" & "addTab('#t" & menuList.Rows(dtSize).Item("PermissionItemID") & "','" & menuList.Rows(dtSize).Item("PermissionItemName") & "','" & menuList.Rows(dtSize).Item("ExtraUrl") & "&LangID=" & subMD & "&InvId=" & isInv & "');" & """" & ">"
+                    HTML &= "<button style=" & """" & "width:70px; height:70px;" & """" & " type=" & """" & "button" & """" & " onclick=" & """" & "addTab('#t" & menuList.Rows(dtSize).Item("PermissionItemID") & "','" & menuList.Rows(dtSize).Item("PermissionItemName") & "','" & menuList.Rows(dtSize).Item("ExtraUrl") & "&LangID=" & langCode & "&InvId=" & isInv & "');" & """" & ">"
                 End If
                 HTML &= "<img src=" & """" & imagePath & """" & " style=" & """" & "border:none;" & """" & " />"
                 HTML &= "</button>"
@@ -513,8 +513,8 @@ Public Class FrameMenu
 
     Private Function GenerateMainMenuInventory(ByVal PermissionGroupID As Integer, ByVal PermissionGroupName As String, ByVal DtData As DataTable, ByVal classSpan As String, ByVal LangID As Integer) As String
         Dim HTML As String = ""
-        Dim SubMD, linkReceiveFromPO, linkReceiveFromOrder, linkReceiveFromTransfer As String
-        SubMD = ""
+        Dim langCode, linkReceiveFromPO, linkReceiveFromOrder, linkReceiveFromTransfer As String
+        langCode = ""
         linkReceiveFromPO = ""
         linkReceiveFromOrder = ""
         linkReceiveFromTransfer = ""
@@ -522,12 +522,12 @@ Public Class FrameMenu
             linkReceiveFromPO = "Receive From PO"
             linkReceiveFromOrder = "Receive From Order"
             linkReceiveFromTransfer = "Receive From Transfer"
-            SubMD = "en"
+            langCode = "en"
         ElseIf LangID = 2 Then
             linkReceiveFromPO = "เอกสารรับจากสั่งซื้อ"
             linkReceiveFromOrder = "เอกสารการรับตรง"
             linkReceiveFromTransfer = "เอกสารรับจากการโอนสินค้า"
-            SubMD = "th"
+            langCode = "th"
         End If
         HTML &= "<li><a href=" & """" & "#" & """" & "><span class=" & """" & classSpan & """" & "></span>" & PermissionGroupName & "</a>"
         ' ============================= Prepare Data Item ============================ '
@@ -538,14 +538,14 @@ Public Class FrameMenu
         Dim i As Integer
         For i = 0 To dtItem.Rows.Count - 1
             If dtItem.Rows(i).Item("PermissionItemID") = 15046 Then
-                HTML &= "<li><a href=" & """" & dtItem.Rows(i).Item("ExtraUrl") & "&LangID=" & SubMD & """" & "><span class=" & """" & classSpan & """" & "></span>" & dtItem.Rows(i).Item("PermissionItemName") & "</a>"
+                HTML &= "<li><a href=" & """" & dtItem.Rows(i).Item("ExtraUrl") & "&LangID=" & langCode & """" & "><span class=" & """" & classSpan & """" & "></span>" & dtItem.Rows(i).Item("PermissionItemName") & "</a>"
                 HTML &= "<ul>"
-                HTML &= "<li><span class=" & """" & classSpan & """" & "></span><a href=" & """" & "Inventory/ReceiptFormPO.aspx?LangID=" & SubMD & """" & ">" & linkReceiveFromOrder & "</a></li>"
-                HTML &= "<li><span class=" & """" & classSpan & """" & "></span><a href=" & """" & "Inventory/ReceiptFormPO.aspx?LangID=" & SubMD & """" & ">" & linkReceiveFromPO & "</a></li>"
-                HTML &= "<li><span class=" & """" & classSpan & """" & "></span><a href=" & """" & "Inventory/ReceiptFormTransfer.aspx?LangID=" & SubMD & """" & ">" & linkReceiveFromTransfer & "</a></li>"
+                HTML &= "<li><span class=" & """" & classSpan & """" & "></span><a href=" & """" & "Inventory/ReceiptFormPO.aspx?LangID=" & langCode & """" & ">" & linkReceiveFromOrder & "</a></li>"
+                HTML &= "<li><span class=" & """" & classSpan & """" & "></span><a href=" & """" & "Inventory/ReceiptFormPO.aspx?LangID=" & langCode & """" & ">" & linkReceiveFromPO & "</a></li>"
+                HTML &= "<li><span class=" & """" & classSpan & """" & "></span><a href=" & """" & "Inventory/ReceiptFormTransfer.aspx?LangID=" & langCode & """" & ">" & linkReceiveFromTransfer & "</a></li>"
                 HTML &= "</ul></li>"
             Else
-                HTML &= "<li><a href=" & """" & dtItem.Rows(i).Item("ExtraUrl") & "&LangID=" & SubMD & """" & "><span class=" & """" & classSpan & """" & "></span>" & dtItem.Rows(i).Item("PermissionItemName") & "</a></li>"
+                HTML &= "<li><a href=" & """" & dtItem.Rows(i).Item("ExtraUrl") & "&LangID=" & langCode & """" & "><span class=" & """" & classSpan & """" & "></span>" & dtItem.Rows(i).Item("PermissionItemName") & "</a></li>"
             End If
         Next
         HTML &= "</ul>"
