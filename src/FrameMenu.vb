@@ -18,7 +18,7 @@ Public Class FrameMenu
         'permissionItemAssignID = 3 is page Inventory management
         Try
             Dim menu As String
-            Dim dtMapDate As New DataTable
+            Dim dtGroup As New DataTable
             Dim ParentButtonDialog As String = String.Empty
             Dim strIPAddress As String = ""
             Dim row As DataRow
@@ -42,20 +42,20 @@ Public Class FrameMenu
             If errMsg <> "" Then Return errMsg
 
             ' Prepare checkdata  
-            dtMapDate.Columns.Add("PermissionGroupID", Type.GetType("System.String"))
-            dtMapDate.Columns.Add("PermissionGroupName", Type.GetType("System.String"))
+            dtGroup.Columns.Add("PermissionGroupID", Type.GetType("System.String"))
+            dtGroup.Columns.Add("PermissionGroupName", Type.GetType("System.String"))
             j = 0
             For i = 0 To permissionMenu.Rows.Count - 1
                 If Not IsDBNull(permissionMenu.Rows(i).Item("PermissionItemUrl")) Then
                     If Trim(permissionMenu.Rows(i).Item("PermissionItemUrl")) <> "" Then
-                        row = dtMapDate.NewRow
+                        row = dtGroup.NewRow
                         Select Case CInt(permissionMenu.Rows(i).Item("PermissionGroupID"))
                             Case j
                                 j = permissionMenu.Rows(i).Item("PermissionGroupID")
                             Case Else
                                 row(0) = permissionMenu.Rows(i).Item("PermissionGroupID")
                                 row(1) = permissionMenu.Rows(i).Item("PermissionGroupName")
-                                dtMapDate.Rows.Add(row)
+                                dtGroup.Rows.Add(row)
                                 j = permissionMenu.Rows(i).Item("PermissionGroupID")
                         End Select
                     End If
@@ -65,8 +65,8 @@ Public Class FrameMenu
             ' Generate parent menu
             menu = "<div id=" & """" & id_div & """" & ">"
             ' -------------- Call function BuildMenu ---------------------- '
-            For j = 0 To dtMapDate.Rows.Count - 1
-                menu += (GenerateMenuInventory(dtMapDate.Rows(j)("PermissionGroupID"), dtMapDate.Rows(j)("PermissionGroupName"), permissionMenu, parentDTMenuHasPermIDParent, parentDTMenuLinkURLByPermIDParent, id_div, id_ul, class_li, langID, ParentButtonDialog, requestDocTypeList, transDocTypeList, prepareDocTypeList, roDocTypeList, isInv, strIPAddress, receiveSetting, staffId, staffRoleID))
+            For j = 0 To dtGroup.Rows.Count - 1
+                menu += (GenerateMenuInventory(dtGroup.Rows(j)("PermissionGroupID"), dtGroup.Rows(j)("PermissionGroupName"), permissionMenu, parentDTMenuHasPermIDParent, parentDTMenuLinkURLByPermIDParent, id_div, id_ul, class_li, langID, ParentButtonDialog, requestDocTypeList, transDocTypeList, prepareDocTypeList, roDocTypeList, isInv, strIPAddress, receiveSetting, staffId, staffRoleID))
             Next
             '-------------------------------------------------- Call function BuildMenu -------------------------- '
             menu += "</div>"
@@ -83,24 +83,24 @@ Public Class FrameMenu
         Try
             Dim menu As String
             Dim row As DataRow
-            Dim dtMapDate As New DataTable
+            Dim dtGroup As New DataTable
             Dim i, j As Integer
             Dim permissionMenu As DataTable = ListMenu(PermissionCategoryID, PermissionItemAssignID, StaffRoleID, LangID, ObjCnn, ObjDB)
             ' Prepare checkdata  
-            dtMapDate.Columns.Add("PermissionGroupID", Type.GetType("System.String"))
-            dtMapDate.Columns.Add("PermissionGroupName", Type.GetType("System.String"))
+            dtGroup.Columns.Add("PermissionGroupID", Type.GetType("System.String"))
+            dtGroup.Columns.Add("PermissionGroupName", Type.GetType("System.String"))
             j = 0
             For i = 0 To permissionMenu.Rows.Count - 1
                 If Not IsDBNull(permissionMenu.Rows(i).Item("PermissionItemUrl")) Then
                     If Trim(permissionMenu.Rows(i).Item("PermissionItemUrl")) <> "" Then
-                        row = dtMapDate.NewRow
+                        row = dtGroup.NewRow
                         Select Case CInt(permissionMenu.Rows(i).Item("PermissionGroupID"))
                             Case j
                                 j = permissionMenu.Rows(i).Item("PermissionGroupID")
                             Case Else
                                 row(0) = permissionMenu.Rows(i).Item("PermissionGroupID")
                                 row(1) = permissionMenu.Rows(i).Item("PermissionGroupName")
-                                dtMapDate.Rows.Add(row)
+                                dtGroup.Rows.Add(row)
                                 j = permissionMenu.Rows(i).Item("PermissionGroupID")
                         End Select
                     End If
@@ -109,8 +109,8 @@ Public Class FrameMenu
             ' Generate parent menu
             menu = "<ul class=" & """" & class_ul & """" & ">"
             ' -------------- Call function BuildMenu ---------------------- '
-            For j = 0 To dtMapDate.Rows.Count - 1
-                menu += (GenerateMainMenuInventory(dtMapDate.Rows(j)("PermissionGroupID"), dtMapDate.Rows(j)("PermissionGroupName"), permissionMenu, class_span, LangID))
+            For j = 0 To dtGroup.Rows.Count - 1
+                menu += (GenerateMainMenuInventory(dtGroup.Rows(j)("PermissionGroupID"), dtGroup.Rows(j)("PermissionGroupName"), permissionMenu, class_span, LangID))
             Next
             '-------------------------------------------------- Call function BuildMenu -------------------------- '
             menu += "</ul>"
@@ -129,25 +129,25 @@ Public Class FrameMenu
         Try
             Dim menu As String
             Dim row As DataRow
-            Dim dtMapDate As New DataTable
+            Dim dtGroup As New DataTable
             Dim i, j As Integer
             Dim id As Integer
             Dim permissionMenu As DataTable = ListMenu(PermissionCategoryID, PermissionItemAssignID, StaffRoleID, LangID, ObjCnn, ObjDB)
             ' Prepare checkdata  
-            dtMapDate.Columns.Add("PermissionGroupID", Type.GetType("System.String"))
-            dtMapDate.Columns.Add("PermissionGroupName", Type.GetType("System.String"))
+            dtGroup.Columns.Add("PermissionGroupID", Type.GetType("System.String"))
+            dtGroup.Columns.Add("PermissionGroupName", Type.GetType("System.String"))
             j = 0
             For i = 0 To permissionMenu.Rows.Count - 1
                 If Not IsDBNull(permissionMenu.Rows(i).Item("PermissionItemUrl")) Then
                     If Trim(permissionMenu.Rows(i).Item("PermissionItemUrl")) <> "" Then
-                        row = dtMapDate.NewRow
+                        row = dtGroup.NewRow
                         Select Case CInt(permissionMenu.Rows(i).Item("PermissionGroupID"))
                             Case j
                                 j = permissionMenu.Rows(i).Item("PermissionGroupID")
                             Case Else
                                 row(0) = permissionMenu.Rows(i).Item("PermissionGroupID")
                                 row(1) = permissionMenu.Rows(i).Item("PermissionGroupName")
-                                dtMapDate.Rows.Add(row)
+                                dtGroup.Rows.Add(row)
                                 j = permissionMenu.Rows(i).Item("PermissionGroupID")
                         End Select
                     End If
@@ -165,8 +165,8 @@ Public Class FrameMenu
             menu += ">"
             ' -------------- Call function BuildMenu ---------------------- '
             id = 1
-            For j = 0 To dtMapDate.Rows.Count - 1
-                menu += (GenerateAccordionMenu(id, dtMapDate.Rows(j)("PermissionGroupID"), dtMapDate.Rows(j)("PermissionGroupName"), permissionMenu, _
+            For j = 0 To dtGroup.Rows.Count - 1
+                menu += (GenerateAccordionMenu(id, dtGroup.Rows(j)("PermissionGroupID"), dtGroup.Rows(j)("PermissionGroupName"), permissionMenu, _
                                                IdHeader, ClassHeader, ClassIcon, _
                                                IdItem, ClassItem, _
                                                IdUL, ClassUL))
