@@ -342,11 +342,11 @@ Public Class FrameMenu
                                             ByVal isInv As Integer, ByVal strIPAddress As String, ByVal ReceiveSetting As Integer, _
                                             ByVal staffId As Integer, ByVal staffRoleId As Integer) As String
         Dim selectStr As String = ""
-        Dim dtSize As Integer
+        Dim itemIndex As Integer
         Dim findRows As DataRow()
         Dim i, j As Integer
         Dim HTML, actionPage, url, langCode As String
-        dtSize = 0
+        itemIndex = 0
         HTML = "<div style=" & """" & "font-weight:bold; font-size:12px;" & """" & ">" & permissionGroupName & "</div>"
         HTML &= "<div style=" & """" & "clear: both; width:100%; height: 1px; border-bottom:#ccc 1px solid;" & """" & ">&nbsp;</div>"
         Dim menuList As New DataTable
@@ -361,27 +361,27 @@ Public Class FrameMenu
         End If
         Call PrepareDataItem(permissionGroupID, menuList, dtData)
 
-        For dtSize = 0 To menuList.Rows.Count - 1
-            imagePath = "images/icon/" & menuList.Rows(dtSize).Item("PermissionItemID") & ".png"
-            If dtSize = 5 Then
+        For itemIndex = 0 To menuList.Rows.Count - 1
+            imagePath = "images/icon/" & menuList.Rows(itemIndex).Item("PermissionItemID") & ".png"
+            If itemIndex = 5 Then
                 HTML &= "<div style=" & """" & "clear: both; width:100%;" & """" & ">&nbsp;</div>"
             End If
-            If menuList.Rows(dtSize).Item("PermissionItemID") = 15046 Or menuList.Rows(dtSize).Item("PermissionItemID") = 15047 Or menuList.Rows(dtSize).Item("PermissionItemID") = 15048 _
-                Or menuList.Rows(dtSize).Item("PermissionItemID") = 15068 Or menuList.Rows(dtSize).Item("PermissionItemID") = 15050 Or menuList.Rows(dtSize).Item("PermissionItemID") = 15058 _
-                Or menuList.Rows(dtSize).Item("PermissionItemID") = 15066 Or menuList.Rows(dtSize).Item("PermissionItemID") = 15079 Then
+            If menuList.Rows(itemIndex).Item("PermissionItemID") = 15046 Or menuList.Rows(itemIndex).Item("PermissionItemID") = 15047 Or menuList.Rows(itemIndex).Item("PermissionItemID") = 15048 _
+                Or menuList.Rows(itemIndex).Item("PermissionItemID") = 15068 Or menuList.Rows(itemIndex).Item("PermissionItemID") = 15050 Or menuList.Rows(itemIndex).Item("PermissionItemID") = 15058 _
+                Or menuList.Rows(itemIndex).Item("PermissionItemID") = 15066 Or menuList.Rows(itemIndex).Item("PermissionItemID") = 15079 Then
                 HTML &= "<div style=" & """" & "float:left; width:70px; margin:10px;" & """" & ">"
                 HTML &= "<div>"
-                HTML &= "<button style=" & """" & "width:70px; height:70px;" & """" & " type=" & """" & "button" & """" & " onclick=" & """" & "popupdialog('" & "dialog_" & menuList.Rows(dtSize).Item("PermissionItemID") & "');" & """" & ">"
+                HTML &= "<button style=" & """" & "width:70px; height:70px;" & """" & " type=" & """" & "button" & """" & " onclick=" & """" & "popupdialog('" & "dialog_" & menuList.Rows(itemIndex).Item("PermissionItemID") & "');" & """" & ">"
                 HTML &= "<img src=" & """" & imagePath & """" & " style=" & """" & "border:none;" & """" & " />"
                 HTML &= "</button>"
                 HTML &= "</div>"
                 HTML &= "<div style=" & """" & "text-align:center" & """" & ">"
-                HTML &= "<span>" & menuList.Rows(dtSize).Item("PermissionItemName") & "</span>"
+                HTML &= "<span>" & menuList.Rows(itemIndex).Item("PermissionItemName") & "</span>"
                 HTML &= "</div>"
                 HTML &= "</div>"
 
-                parentButton &= " <div id=" & """" & "dialog_" & menuList.Rows(dtSize).Item("PermissionItemID") & """" & " title=" & """" & menuList.Rows(dtSize).Item("PermissionItemName") & """" & " style=" & """" & "display:none;" & """" & ">"
-                Select Case menuList.Rows(dtSize).Item("PermissionItemID")
+                parentButton &= " <div id=" & """" & "dialog_" & menuList.Rows(itemIndex).Item("PermissionItemID") & """" & " title=" & """" & menuList.Rows(itemIndex).Item("PermissionItemName") & """" & " style=" & """" & "display:none;" & """" & ">"
+                Select Case menuList.Rows(itemIndex).Item("PermissionItemID")
                     Case 15047
 
                         For i = 0 To transferDocumentTypeList.Count - 1
@@ -389,7 +389,7 @@ Public Class FrameMenu
                             url = "Inventory/TransferDocument.aspx?LangID=" & langCode
                             parentButton &= "<div style=" & """" & "float:left; width:70px; margin:10px;" & """" & ">"
                             parentButton &= "<div>"
-                            parentButton &= "<button style=" & """" & "width:70px; height:70px;" & """" & " type=" & """" & "button" & """" & " onclick=" & """" & "addTab('#t" & menuList.Rows(dtSize).Item("PermissionItemID") & "','" & transferDocumentTypeList(i).DocumentTypeName & "','" & url & actionPage & "');" & """" & ">"
+                            parentButton &= "<button style=" & """" & "width:70px; height:70px;" & """" & " type=" & """" & "button" & """" & " onclick=" & """" & "addTab('#t" & menuList.Rows(itemIndex).Item("PermissionItemID") & "','" & transferDocumentTypeList(i).DocumentTypeName & "','" & url & actionPage & "');" & """" & ">"
                             parentButton &= "<img src=" & """" & imagePath & """" & " style=" & """" & "border:none;" & """" & " />"
                             parentButton &= "</button>"
                             parentButton &= "</div>"
@@ -410,7 +410,7 @@ Public Class FrameMenu
 
                             parentButton &= "<div style=" & """" & "float:left; width:70px; margin:10px;" & """" & ">"
                             parentButton &= "<div>"
-                            parentButton &= "<button style=" & """" & "width:70px; height:70px;" & """" & " type=" & """" & "button" & """" & " onclick=" & """" & "addTab('#t" & menuList.Rows(dtSize).Item("PermissionItemID") & "','" & roTransferDocumentTypeList(j).DocumentTypeName & "','" & url & actionPage & "');" & """" & ">"
+                            parentButton &= "<button style=" & """" & "width:70px; height:70px;" & """" & " type=" & """" & "button" & """" & " onclick=" & """" & "addTab('#t" & menuList.Rows(itemIndex).Item("PermissionItemID") & "','" & roTransferDocumentTypeList(j).DocumentTypeName & "','" & url & actionPage & "');" & """" & ">"
                             parentButton &= "<img src=" & """" & imagePath & """" & " style=" & """" & "border:none;" & """" & " />"
                             parentButton &= "</button>"
                             parentButton &= "</div>"
@@ -431,7 +431,7 @@ Public Class FrameMenu
 
                             parentButton &= "<div style=" & """" & "float:left; width:70px; margin:10px;" & """" & ">"
                             parentButton &= "<div>"
-                            parentButton &= "<button style=" & """" & "width:70px; height:70px;" & """" & " type=" & """" & "button" & """" & " onclick=" & """" & "addTab('#t" & menuList.Rows(dtSize).Item("PermissionItemID") & "','" & requestDocumentTypeList(i).DocumentTypeName & "','" & url & actionPage & "');" & """" & ">"
+                            parentButton &= "<button style=" & """" & "width:70px; height:70px;" & """" & " type=" & """" & "button" & """" & " onclick=" & """" & "addTab('#t" & menuList.Rows(itemIndex).Item("PermissionItemID") & "','" & requestDocumentTypeList(i).DocumentTypeName & "','" & url & actionPage & "');" & """" & ">"
                             parentButton &= "<img src=" & """" & imagePath & """" & " style=" & """" & "border:none;" & """" & " />"
                             parentButton &= "</button>"
                             parentButton &= "</div>"
@@ -447,7 +447,7 @@ Public Class FrameMenu
                             url = "Inventory/PackingManagement.aspx?LangID=" & langCode
                             parentButton &= "<div style=" & """" & "float:left; width:70px; margin:10px;" & """" & ">"
                             parentButton &= "<div>"
-                            parentButton &= "<button style=" & """" & "width:70px; height:70px;" & """" & " type=" & """" & "button" & """" & " onclick=" & """" & "addTab('#t" & menuList.Rows(dtSize).Item("PermissionItemID") & "','รอบเตรียม" & requestDocumentTypeList(i).DocumentTypeName & "','" & url & actionPage & "');" & """" & ">"
+                            parentButton &= "<button style=" & """" & "width:70px; height:70px;" & """" & " type=" & """" & "button" & """" & " onclick=" & """" & "addTab('#t" & menuList.Rows(itemIndex).Item("PermissionItemID") & "','รอบเตรียม" & requestDocumentTypeList(i).DocumentTypeName & "','" & url & actionPage & "');" & """" & ">"
                             parentButton &= "<img src=" & """" & imagePath & """" & " style=" & """" & "border:none;" & """" & " />"
                             parentButton &= "</button>"
                             parentButton &= "</div>"
@@ -457,7 +457,7 @@ Public Class FrameMenu
                             parentButton &= "</div>"
                         Next
                     Case Else
-                        selectStr = "PermissionItemIDParent=" & menuList.Rows(dtSize).Item("PermissionItemID")
+                        selectStr = "PermissionItemIDParent=" & menuList.Rows(itemIndex).Item("PermissionItemID")
                         findRows = dtParentURL.Select(selectStr)
 
                         For j = 0 To (findRows.Length) - 1
@@ -486,23 +486,23 @@ Public Class FrameMenu
             Else
                 HTML &= "<div style=" & """" & "float:left; width:70px; margin:10px;" & """" & ">"
                 HTML &= "<div>"
-                If menuList.Rows(dtSize).Item("PermissionItemID") = 15097 Then 'button new document of inventory
+                If menuList.Rows(itemIndex).Item("PermissionItemID") = 15097 Then 'button new document of inventory
                     If isInv = 1 Then 'head office inventory opens the local page, otherwise the page on the head office server
                         url = "Inventory/PODocumentFromSelectBatch.aspx?LangID=" & langCode & "&staffId=" & staffId & "&staffRoleId=" & staffRoleId & "&InvId=" & isInv
                     Else
                         url = "http://" & strIPAddress & "/promiseinventory/Inventory/PODocumentFromSelectBatch.aspx?LangID=" & langCode & "&LinkAction=1&staffId=" & staffId & "&staffRoleId=" & staffRoleId & "&InvId=" & isInv
                     End If
-                    HTML &= "<button style=" & """" & "width:70px; height:70px;" & """" & " type=" & """" & "button" & """" & " onclick=" & """" & "addTab('#t" & menuList.Rows(dtSize).Item("PermissionItemID") & "','" & menuList.Rows(dtSize).Item("PermissionItemName") & "','" & url & "');" & """" & ">"
-                ElseIf menuList.Rows(dtSize).Item("PermissionItemID") = 15098 Then
+                    HTML &= "<button style=" & """" & "width:70px; height:70px;" & """" & " type=" & """" & "button" & """" & " onclick=" & """" & "addTab('#t" & menuList.Rows(itemIndex).Item("PermissionItemID") & "','" & menuList.Rows(itemIndex).Item("PermissionItemName") & "','" & url & "');" & """" & ">"
+                ElseIf menuList.Rows(itemIndex).Item("PermissionItemID") = 15098 Then
                     HTML &= "<button style=" & """" & "width:70px; height:70px;" & """" & " type=" & """" & "button" & """" & " onclick=" & """" & "Logout();" & """" & ">"
                 Else
-                    HTML &= "<button style=" & """" & "width:70px; height:70px;" & """" & " type=" & """" & "button" & """" & " onclick=" & """" & "addTab('#t" & menuList.Rows(dtSize).Item("PermissionItemID") & "','" & menuList.Rows(dtSize).Item("PermissionItemName") & "','" & menuList.Rows(dtSize).Item("ExtraUrl") & "&LangID=" & langCode & "&InvId=" & isInv & "');" & """" & ">"
+                    HTML &= "<button style=" & """" & "width:70px; height:70px;" & """" & " type=" & """" & "button" & """" & " onclick=" & """" & "addTab('#t" & menuList.Rows(itemIndex).Item("PermissionItemID") & "','" & menuList.Rows(itemIndex).Item("PermissionItemName") & "','" & menuList.Rows(itemIndex).Item("ExtraUrl") & "&LangID=" & langCode & "&InvId=" & isInv & "');" & """" & ">"
                 End If
                 HTML &= "<img src=" & """" & imagePath & """" & " style=" & """" & "border:none;" & """" & " />"
                 HTML &= "</button>"
                 HTML &= "</div>"
                 HTML &= "<div style=" & """" & "text-align:center" & """" & ">"
-                HTML &= "<span>" & menuList.Rows(dtSize).Item("PermissionItemName") & "</span>"
+                HTML &= "<span>" & menuList.Rows(itemIndex).Item("PermissionItemName") & "</span>"
                 HTML &= "</div>"
                 HTML &= "</div>"
             End If
