@@ -10,7 +10,6 @@ Imports POSInventoryPOROModule
 ''' CLS Generate Menu HTML
 ''' </summary>
 Public Class FrameMenu
-    Private docData As DocumentTypeFromTransferGroup_Data
     Dim objInv As POSInventoryPOROModule.POSInventoryPOROModule
 
     Public Function MenuInventory(ByVal ObjDB As POSControl.CDBUtil, ByVal ObjCnn As MySql.Data.MySqlClient.MySqlConnection, ByVal permissionCategoryID As Integer, ByVal permissionItemAssignID As String, ByVal staffRoleID As Integer, ByVal staffId As Integer, ByVal langID As Integer, ByVal receiveSetting As Integer,
@@ -29,7 +28,6 @@ Public Class FrameMenu
             Dim parentDTMenuLinkURLByPermIDParent As DataTable = ListLinkURLPermissionItemIdParent(ObjDB, ObjCnn, staffRoleID, langID)
             Dim permissionMenu As DataTable = ListMenu(permissionCategoryID, permissionItemAssignID, staffRoleID, langID, ObjCnn, ObjDB, isInv)
 
-            docData = New DocumentTypeFromTransferGroup_Data
             objInv = New POSInventoryPOROModule.POSInventoryPOROModule(ObjDB, ObjCnn, staffId, 1, langID)
 
             Dim requestDocTypeList, transDocTypeList, prepareDocTypeList, roDocTypeList As List(Of DocumentTypeFromTransferGroup_Data)
@@ -154,7 +152,6 @@ Public Class FrameMenu
                 End If
             Next
             ' Generate parent menu
-            menu = ""
             menu = "<div"
             If IdSelector <> "" Then
                 menu += " id=" & """" & IdSelector & """"
@@ -346,7 +343,6 @@ Public Class FrameMenu
         Dim findRows As DataRow()
         Dim i, j As Integer
         Dim HTML, actionPage, url, langCode As String
-        itemIndex = 0
         HTML = "<div style=" & """" & "font-weight:bold; font-size:12px;" & """" & ">" & permissionGroupName & "</div>"
         HTML &= "<div style=" & """" & "clear: both; width:100%; height: 1px; border-bottom:#ccc 1px solid;" & """" & ">&nbsp;</div>"
         Dim menuList As New DataTable
